@@ -101,7 +101,7 @@ Module Common
             Dim FolderUsed As String = GlobalSettingsPath
             ' Any exception while building or checking the permission counts as no write access.
             Try
-                FolderSecurity = New System.Security.Permissions.FileIOPermission(Security.Permissions.FileIOPermissionAccess.Write, FolderUsed)
+                FolderSecurity = New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.Write, FolderUsed)
                 If (System.Security.SecurityManager.IsGranted(FolderSecurity)) Then
                     Return True
                 Else

@@ -148,7 +148,7 @@ Public Class cSynchronization
         ' is sent without it.
         If IsValidToken(ServerHostID, ServerPort, Auth_Token) Then
             request.PreAuthenticate = True
-            request.Headers.Add("Authorization", "Bearer " & Auth_Token.b)
+            request.Headers.Add("Authorization", "Bearer " & Auth_Token.Token)
         End If
         Dim response = request.GetResponse()
         Return response
@@ -165,7 +165,7 @@ Public Class cSynchronization
         request.ContentType = "application/json"
         If IsValidToken(ServerHostID, ServerPort, Auth_Token) Then
             request.PreAuthenticate = True
-            request.Headers.Add("Authorization", "Bearer " & Auth_Token.b)
+            request.Headers.Add("Authorization", "Bearer " & Auth_Token.Token)
         End If
         Dim response = request.GetResponse()
         Return response
