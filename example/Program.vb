@@ -1,3 +1,5 @@
+' The example: does the add-in's part for the licence check. CadHost is a plain stand-in for the CAD
+' program, which is not rebuilt here.
 Imports Settings = MDToolsLicenseManagerSettings.Common
 
 ''' <summary>

@@ -61,19 +61,19 @@ Public Class DialogTests
     <Fact>
     Public Sub ChangeLicenseTypeToCloudRestartsTheTimerAndTheNextCheckUsesTheServer()
         Dim check As MDToolsLicenseCheck = LicenseCheckTests.NewCheck("Network, Local")
-        Dim strip As String = Nothing
+        Dim strip As String = Nothing, continueShown As Boolean = True, shownType As String = Nothing, shownServer As String = Nothing, portEnabled As Boolean = True
         WhenShown(AddressOf Manager,
             Sub(f)
                 Dim box As CollapsibleGrpBox = CType(f, LicenseManager).CollapsibleGrpBox1
                 strip = box.LblLicenseType.Text
-                Assert.False(box.BtnContinue.Visible)
+                continueShown = box.BtnContinue.Visible
                 WhenShown(AddressOf Options,
                     Sub(o)
                         Dim dialog As LicenseOptionsMDTools = CType(o, LicenseOptionsMDTools)
-                        Assert.Equal("Network, Local", dialog.cboLicenseType.Text)
-                        Assert.Equal("localhost", dialog.txtServerID.Text)
+                        shownType = dialog.cboLicenseType.Text
+                        shownServer = dialog.txtServerID.Text
                         dialog.cboLicenseType.SelectedItem = "Network, Cloud"
-                        Assert.False(dialog.txtPort.Enabled)
+                        portEnabled = dialog.txtPort.Enabled
                         dialog.txtServerID.Text = "instance-42"
                         dialog.btnOK.PerformClick()
                     End Sub)
@@ -81,6 +81,10 @@ Public Class DialogTests
             End Sub)
         check.ShowLicenseOption(timerOption, model, False)
         Assert.Equal("Network, Local", strip)
+        Assert.False(continueShown)
+        Assert.Equal("Network, Local", shownType)
+        Assert.Equal("localhost", shownServer)
+        Assert.False(portEnabled)
         Assert.Equal(Timers.RestartTimer, timerOption)
         Assert.Equal(Model.NetworkCloud, model)
         Assert.Equal("Network, Cloud", Settings.LicenseType)
