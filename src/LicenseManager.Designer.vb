@@ -27,7 +27,6 @@ Partial Class LicenseManager
         '
         'CollapsibleGrpBox1
         '
-        Me.CollapsibleGrpBox1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CollapsibleGrpBox1.Location = New System.Drawing.Point(0, 0)
         Me.CollapsibleGrpBox1.Name = "CollapsibleGrpBox1"
         Me.CollapsibleGrpBox1.Size = New System.Drawing.Size(488, 266)

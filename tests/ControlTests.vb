@@ -1,28 +1,49 @@
-''' <summary>The two WinForms controls, shown on a form as a dialog shows them.</summary>
+''' <summary>The two WinForms controls: the strip inside the license manager, the line on a form.</summary>
 Public Class ControlTests
     Private Shared Sub ClickOn(ByVal target As Control)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>
+    ''' Opens the license manager as the add-in does after load and clicks the strip twice. Hands
+    ''' back the control's height before, after the first and after the second click, then the
+    ''' collapsed height.
+    ''' </summary>
+    Private Shared Function StripHeightsInTheDialog(ByVal licenseType As String, ByVal collapsed As List(Of Boolean)) As List(Of Integer)
+        Dim host As New HostWindow
+        host.Window.Show()
+        Dim check As MDToolsLicenseCheck = LicenseCheckTests.NewCheck(licenseType)
+        check.Application = host
+        Dim heights As New List(Of Integer)
+        WhenShown(Function(f) TypeOf f Is LicenseManager,
+            Sub(f)
+                Dim box As CollapsibleGrpBox = CType(f, LicenseManager).CollapsibleGrpBox1
+                AddHandler box.Collapsed, Sub(isCollapsed) collapsed.Add(isCollapsed)
+                heights.Add(box.Height)
+                ClickOn(box.lblHeader)
+                heights.Add(box.Height)
+                ClickOn(box.LblLicenseType)
+                heights.Add(box.Height)
+                heights.Add(box.PanelLblLicenseType.Height + 30)
+                f.Close()
+            End Sub)
+        check.ShowLicenseOption(Nothing, Nothing, False)
+        Common.oApp = Nothing
+        host.Window.Dispose()
+        Return heights
+    End Function
+
     <Fact>
-    Public Sub StripCollapsesAndExpandsOnAClickButNotInEvaluation()
-        Using host As New Form
-            Dim box As New CollapsibleGrpBox
-            host.Controls.Add(box)
-            host.Show()
-            Dim fullHeight As Integer = box.Height
-            Dim collapsed As New List(Of Boolean)
-            AddHandler box.Collapsed, Sub(isCollapsed) collapsed.Add(isCollapsed)
-            box.NetworkName = "Network, Local"
-            ClickOn(box.lblHeader)
-            Assert.Equal(box.PanelLblLicenseType.Height + 30, box.Height)
-            ClickOn(box.LblLicenseType)
-            Assert.Equal(fullHeight, box.Height)
-            Assert.Equal({True, False}, collapsed)
-            box.NetworkName = " evaluation "
-            ClickOn(box.lblHeader)
-            Assert.Equal(fullHeight, box.Height)
-        End Using
+    Public Sub StripCollapsesAndExpandsInTheLicenseManagerButNotInEvaluation()
+        Dim collapsed As New List(Of Boolean)
+        Dim heights As List(Of Integer) = StripHeightsInTheDialog("Network, Local", collapsed)
+        Dim fullHeight As Integer = heights(0), collapsedHeight As Integer = heights(3)
+        Assert.Equal({fullHeight, collapsedHeight, fullHeight}, heights.Take(3))
+        Assert.NotEqual(fullHeight, collapsedHeight)
+        Assert.Equal({True, False}, collapsed)
+        heights = StripHeightsInTheDialog(" evaluation ", collapsed)
+        Assert.Equal({heights(0), heights(0), heights(0)}, heights.Take(3))
+        Assert.Equal(2, collapsed.Count)
     End Sub
 
     <Fact>
