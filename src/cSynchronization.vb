@@ -57,7 +57,9 @@ Public Class cSynchronization
                     Return NLRLastSyncTime
                 End If
             Catch ex As Exception
-                ' Nothing for a Date is Date.MinValue, and strErrormsg is left unchanged here.
+                ' Nothing for a Date is Date.MinValue, and strErrormsg tells why the reply could not
+                ' be read.
+                strErrormsg = ex.Message
                 Return Nothing
             End Try
         Else
@@ -91,7 +93,8 @@ Public Class cSynchronization
                     Return NLRLastSyncTime
                 End If
             Catch ex As Exception
-                Return Nothing
+                ' A reply that cannot be read reaches IsSyncDoneInValidInterval as its error.
+                Throw
             End Try
         Else
             strErrormsg = Response.status
@@ -105,8 +108,8 @@ Public Class cSynchronization
     Public Function IsSyncDoneInValidInterval(Optional ByRef strErrormsg As String = Nothing) As Boolean
         Dim ServerSyncLastTime As Date
         Dim IsPendingSyncZero As Integer
-        ' Exceptions from the web requests, such as a WebException, are caught here and not in
-        ' GetServerLastSyncTimeAndCount.
+        ' Exceptions from the web requests, such as a WebException, and from reading the sync
+        ' reply are caught here and not in GetServerLastSyncTimeAndCount.
         Try
             ServerSyncLastTime = Date.Parse(GetServerLastSyncTimeAndCount(IsPendingSyncZero, strErrormsg)) 'Pass string to get any error messages
         Catch ex As Exception

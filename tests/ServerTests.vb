@@ -69,6 +69,31 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub SyncCheckFailsWithAMessageWhenTheReplyCannotBeRead()
+        Using listener As New HttpListener
+            listener.Prefixes.Add("http://localhost:7071/")
+            listener.Start()
+            Threading.Tasks.Task.Run(
+                Sub()
+                    Dim page As Byte() = Text.Encoding.ASCII.GetBytes("<html>Service Unavailable</html>")
+                    Try
+                        Do
+                            Dim context As HttpListenerContext = listener.GetContext()
+                            context.Response.OutputStream.Write(page, 0, page.Length)
+                            context.Response.Close()
+                        Loop
+                    Catch ex As Exception
+                    End Try
+                End Sub)
+            Dim msg As String = Nothing, lastSyncMsg As String = Nothing
+            Assert.False(New cSynchronization("localhost", "7071").IsSyncDoneInValidInterval(msg))
+            Assert.False(String.IsNullOrEmpty(msg))
+            Assert.Equal(Date.MinValue, New cSynchronization("localhost", "7071").GetServerLastSyncTime(lastSyncMsg))
+            Assert.False(String.IsNullOrEmpty(lastSyncMsg))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SyncCheckWithoutServerGivesTheUriError()
         Dim msg As String = Nothing
         Assert.False(New cSynchronization("", "7070").IsSyncDoneInValidInterval(msg))
