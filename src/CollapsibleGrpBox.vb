@@ -52,12 +52,13 @@ Partial Public Class CollapsibleGrpBox
         End Get
         Set(ByVal value As Boolean)
             ' The full height is saved only when it is still 0, at the first collapse, so later
-            ' resizes do not change the height restored on expand. The collapsed height is the
-            ' type strip plus 30, PanelHeader's designed height. At 96 DPI that is 50 + 30 = 80,
-            ' where PanelControls starts.
+            ' resizes do not change the height restored on expand. Expanding before any collapse
+            ' keeps the current height. The collapsed height is the type strip plus 30,
+            ' PanelHeader's designed height. At 96 DPI that is 50 + 30 = 80, where PanelControls
+            ' starts.
             varExpanded = value
             If varExpanded Then
-                Me.Height = maxHeight
+                If maxHeight > 0 Then Me.Height = maxHeight
                 ' Index 0 is "up.ico" and index 1 is "down.ico", following the key order set in
                 ' the designer.
                 LblExpandIcon.ImageIndex = 0

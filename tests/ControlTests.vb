@@ -44,6 +44,11 @@ Public Class ControlTests
         heights = StripHeightsInTheDialog(" evaluation ", collapsed)
         Assert.Equal({heights(0), heights(0), heights(0)}, heights.Take(3))
         Assert.Equal(2, collapsed.Count)
+        Using box As New CollapsibleGrpBox
+            Dim designedHeight As Integer = box.Height
+            box.Expanded = True
+            Assert.Equal(designedHeight, box.Height)
+        End Using
     End Sub
 
     <Fact>
