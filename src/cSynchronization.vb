@@ -43,6 +43,8 @@ Public Class cSynchronization
             ' With ASCII decoding, any byte above 0x7F in the body is read as '?'.
             sr = New IO.StreamReader(CType(Response, HttpWebResponse).GetResponseStream(), System.Text.Encoding.ASCII)
             Dim pageContent As String = sr.ReadToEnd
+            sr.Close()
+            Response.Close()
             Try
                 Dim SyncJS As New JavaScriptSerializer
                 Dim SyncObject As SyncResponse
@@ -78,6 +80,8 @@ Public Class cSynchronization
             Dim sr As StreamReader
             sr = New IO.StreamReader(CType(Response, HttpWebResponse).GetResponseStream(), System.Text.Encoding.ASCII)
             Dim pageContent As String = sr.ReadToEnd
+            sr.Close()
+            Response.Close()
             Try
                 Dim SyncJS As New JavaScriptSerializer
                 Dim SyncObject As SyncResponse
@@ -185,6 +189,8 @@ Public Class cSynchronization
         Dim sr As StreamReader
         sr = New IO.StreamReader(CType(llsResponse, HttpWebResponse).GetResponseStream(), System.Text.Encoding.ASCII)
         Dim llspageContent As String = sr.ReadToEnd
+        sr.Close()
+        llsResponse.Close()
 
         Try
             Dim LLSSerializerObj As New JavaScriptSerializer
