@@ -37,7 +37,7 @@ Module Common
     Public Const BorrowFeatueSelector As String = "ALLOW_BORROW"
 
     Public MaxBorrowDays As Integer
-    Public Declare Function GetLocaleInfo Lib "kernel32" Alias "GetLocaleInfoA" (ByVal Locale As Long, ByVal LCType As Long, ByVal lpLCData As String, ByVal cchData As Long) As Long
+    Public Declare Function GetLocaleInfo Lib "kernel32" Alias "GetLocaleInfoA" (ByVal Locale As Integer, ByVal LCType As Integer, ByVal lpLCData As String, ByVal cchData As Integer) As Integer
     Public Const LOCALE_USER_DEFAULT = &H400
     Public Const LOCALE_SSHORTDATE = &H1F ' short date format string
     Public DateFormat As String
