@@ -161,7 +161,7 @@ Partial Public Class CollapsibleGrpBox
         ' The border is drawn here in light gray, so the FixedSingle border set on mouse leave is
         ' turned off at each paint.
         PanelLblLicenseType.BorderStyle = BorderStyle.None
-        e.Graphics.DrawRectangle(Pens.LightGray, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+        e.Graphics.DrawRectangle(Pens.LightGray, 0, 0, PanelLblLicenseType.Width - 1, PanelLblLicenseType.Height - 1)
     End Sub
 
     Private Sub lblLinkChangeLicense_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles lblLinkChangeLicense.Paint
@@ -170,7 +170,8 @@ Partial Public Class CollapsibleGrpBox
             Dim pn As New Pen(objBGColor)
 
             ' Outside hover, a white rectangle is drawn over the label's edge.
-            e.Graphics.DrawRectangle(Pens.White, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+            e.Graphics.DrawRectangle(Pens.White, 0, 0, lblLinkChangeLicense.Width - 1, lblLinkChangeLicense.Height - 1)
+            pn.Dispose()
         End If
     End Sub
     Private Sub LblExpandIcon_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles LblExpandIcon.Paint
@@ -178,7 +179,8 @@ Partial Public Class CollapsibleGrpBox
             Dim objBGColor As Color = sender.parent.backcolor
             Dim pn As New Pen(objBGColor)
 
-            e.Graphics.DrawRectangle(Pens.White, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+            e.Graphics.DrawRectangle(Pens.White, 0, 0, LblExpandIcon.Width - 1, LblExpandIcon.Height - 1)
+            pn.Dispose()
         End If
     End Sub
 
