@@ -53,9 +53,8 @@ Partial Public Class CollapsibleGrpBox
         Set(ByVal value As Boolean)
             ' The full height is saved only when it is still 0, at the first collapse, so later
             ' resizes do not change the height restored on expand. Expanding before any collapse
-            ' keeps the current height. The collapsed height is the type strip plus 30,
-            ' PanelHeader's designed height. At 96 DPI that is 50 + 30 = 80, where PanelControls
-            ' starts.
+            ' keeps the current height. The collapsed height is the type strip plus PanelHeader,
+            ' both as scaled. At 96 DPI that is 50 + 30 = 80, where PanelControls starts.
             varExpanded = value
             If varExpanded Then
                 If maxHeight > 0 Then Me.Height = maxHeight
@@ -64,7 +63,7 @@ Partial Public Class CollapsibleGrpBox
                 LblExpandIcon.ImageIndex = 0
             Else
                 If maxHeight <= 0 Then maxHeight = Me.Height
-                Me.Height = PanelLblLicenseType.Height + 30
+                Me.Height = PanelLblLicenseType.Height + PanelHeader.Height
                 LblExpandIcon.ImageIndex = 1
             End If
             Me.Refresh()

@@ -24,7 +24,7 @@ Public Class ControlTests
                 heights.Add(box.Height)
                 ClickOn(box.LblLicenseType)
                 heights.Add(box.Height)
-                heights.Add(box.PanelLblLicenseType.Height + 30)
+                heights.Add(box.PanelLblLicenseType.Height + box.PanelHeader.Height)
                 f.Close()
             End Sub)
         check.ShowLicenseOption(Nothing, Nothing, False)
