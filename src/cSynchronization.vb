@@ -49,8 +49,8 @@ Public Class cSynchronization
                 Dim SyncJS As New JavaScriptSerializer
                 Dim SyncObject As SyncResponse
                 SyncObject = SyncJS.Deserialize(Of SyncResponse)(pageContent)
-                Dim NLRLastSyncTime As Date = Date.Parse(SyncObject.lastSyncTime) 'Last Server Sync Time
-                Dim NLRLastUpdateTime As Date = Date.Parse(SyncObject.lastUpdateTime) 'Last Server record update time
+                Dim NLRLastSyncTime As Date = SyncObject.lastSyncTime 'Last Server Sync Time
+                Dim NLRLastUpdateTime As Date = SyncObject.lastUpdateTime 'Last Server record update time
                 ' Returns the later of the two times. For example, a sync at 10:00 and an update
                 ' at 10:05 returns 10:05.
                 If NLRLastUpdateTime > NLRLastSyncTime Then
@@ -86,9 +86,9 @@ Public Class cSynchronization
                 Dim SyncJS As New JavaScriptSerializer
                 Dim SyncObject As SyncResponse
                 SyncObject = SyncJS.Deserialize(Of SyncResponse)(pageContent)
-                Dim NLRLastSyncTime As Date = Date.Parse(SyncObject.lastSyncTime) 'Last Server Sync Time
-                Dim NLRLastUpdateTime As Date = Date.Parse(SyncObject.lastUpdateTime) 'Last Server record update time
-                ' This is set only after both dates parse. If parsing throws, the caller's
+                Dim NLRLastSyncTime As Date = SyncObject.lastSyncTime 'Last Server Sync Time
+                Dim NLRLastUpdateTime As Date = SyncObject.lastUpdateTime 'Last Server record update time
+                ' This is set only after the reply is read. If reading throws, the caller's
                 ' variable keeps whatever value it already held.
                 PendingSyncCount = SyncObject.recordsPendingSync 'Get pending sync count
                 If NLRLastUpdateTime > NLRLastSyncTime Then
@@ -115,7 +115,7 @@ Public Class cSynchronization
         ' Exceptions from the web requests, such as a WebException, and from reading the sync
         ' reply are caught here and not in GetServerLastSyncTimeAndCount.
         Try
-            ServerSyncLastTime = Date.Parse(GetServerLastSyncTimeAndCount(IsPendingSyncZero, strErrormsg)) 'Pass string to get any error messages
+            ServerSyncLastTime = GetServerLastSyncTimeAndCount(IsPendingSyncZero, strErrormsg) 'Pass string to get any error messages
         Catch ex As Exception
             If strErrormsg IsNot Nothing Then
                 strErrormsg = strErrormsg + vbNewLine + ex.Message 'Additional exception message, apart from failure message..
