@@ -83,6 +83,7 @@ Public Class ServerTests
                             context.Response.Close()
                         Loop
                     Catch ex As Exception
+                        ' The listener was closed at the end of the test.
                     End Try
                 End Sub)
             Dim msg As String = Nothing, lastSyncMsg As String = Nothing
