@@ -165,21 +165,13 @@ Partial Public Class CollapsibleGrpBox
 
     Private Sub lblLinkChangeLicense_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles lblLinkChangeLicense.Paint
         If PanelLblLicenseTypeMouseHover = False Then
-            Dim objBGColor As Color = sender.parent.backcolor
-            Dim pn As New Pen(objBGColor)
-
             ' Outside hover, a white rectangle is drawn over the label's edge.
             e.Graphics.DrawRectangle(Pens.White, 0, 0, lblLinkChangeLicense.Width - 1, lblLinkChangeLicense.Height - 1)
-            pn.Dispose()
         End If
     End Sub
     Private Sub LblExpandIcon_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles LblExpandIcon.Paint
         If PanelLblLicenseTypeMouseHover = False Then
-            Dim objBGColor As Color = sender.parent.backcolor
-            Dim pn As New Pen(objBGColor)
-
             e.Graphics.DrawRectangle(Pens.White, 0, 0, LblExpandIcon.Width - 1, LblExpandIcon.Height - 1)
-            pn.Dispose()
         End If
     End Sub
 
