@@ -136,7 +136,7 @@ Partial Public Class CollapsibleGrpBox
         PanelLblLicenseTypeMouseHover = True
     End Sub
 
-    Private Sub lblHeader_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PanelLblLicenseType.MouseLeave
+    Private Sub PanelLblLicenseType_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PanelLblLicenseType.MouseLeave
         If PanelClicked = False Then
             lblHeader.BorderStyle = BorderStyle.None
             lblHeader.BackColor = Color.White
