@@ -16,11 +16,9 @@ Public Class cGenerateToken
     End Sub
 
     Private Shared Function GenerateToken(ByVal vServerName As String, ByVal vServerPort As String) As Token
-        Dim opToken As Token
         serverName = vServerName
         serverPort = vServerPort
-        opToken = GenerateTokenData()
-        Return opToken
+        Return GenerateTokenData()
 
     End Function
 
@@ -35,7 +33,7 @@ Public Class cGenerateToken
             If Not TokenArr Is Nothing Then
                 ' Only a reply with exactly three "$"-separated fields is used, and the middle
                 ' field is ignored. Any other count returns an empty token.
-                If Microsoft.VisualBasic.UBound(TokenArr) = 2 Then
+                If UBound(TokenArr) = 2 Then
                     opToken.Expiary = CDate(TokenArr(0))
                     opToken.Token = TokenArr(2)
                 End If
@@ -57,7 +55,7 @@ Public Class cGenerateToken
         End If
 
         ' A token counts as valid only while its expiry is later than the local current time.
-        If DateTime.Parse(CStr(ipToken.Expiary)).CompareTo(Now) > 0 Then
+        If ipToken.Expiary.CompareTo(Now) > 0 Then
             isValid = True
         End If
 
@@ -68,7 +66,7 @@ Public Class cGenerateToken
             If ipToken.Expiary = Nothing Then
                 isValid = False
             End If
-            If DateTime.Parse(CStr(ipToken.Expiary)).CompareTo(Now) > 0 Then
+            If ipToken.Expiary.CompareTo(Now) > 0 Then
                 isValid = True
             End If
         End If
